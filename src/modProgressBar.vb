@@ -18,11 +18,11 @@ Module modProgressBar
         Select Case style
 
             Case 1
-                FrmMain.PrgBarUpdate.Style() = ProgressBarStyle.Blocks
+                FrmMain.PrgBarUpdate.Style = ProgressBarStyle.Blocks
             Case 2
-                FrmMain.PrgBarUpdate.Style() = ProgressBarStyle.Continuous
+                FrmMain.PrgBarUpdate.Style = ProgressBarStyle.Continuous
             Case 3
-                FrmMain.PrgBarUpdate.Style() = ProgressBarStyle.Marquee
+                FrmMain.PrgBarUpdate.Style = ProgressBarStyle.Marquee
         End Select
 
     End Sub
