@@ -52,12 +52,10 @@ Module modRegistry
         Dim j As Integer
         Dim IndexEnd As Integer
         Dim str As String
-        Dim tmp As Object
         Dim computer As String = "."
         Dim wmi As Object
         Dim instance As Object
         Dim instances As Object
-        Dim instanceCount As Integer
         Dim strPID As String
         Dim i As Integer
 
@@ -71,9 +69,6 @@ Module modRegistry
                 ("Select * from Win32_PNPEntity " & _
                  "Where (ClassGuid = '{4D36E978-E325-11CE-BFC1-08002BE10318}')" _
                  & " and (Name like '%(COM%)')")
-
-        'インスタンス数を取得
-        instanceCount = instances.Count
 
         str = ""
         RetCOMID = ""
@@ -115,8 +110,7 @@ Module modRegistry
                     'Comポート名を取得
                     str = instance.Name
                     'デバイスのIDを取得
-                    tmp = instance.DeviceID
-                    RetDeviceID = tmp.ToString
+                    RetDeviceID = instance.DeviceID
                     'VIDを探す
                     j = RetDeviceID.IndexOf("VID_")
                     If (j <> -1) Then
@@ -173,8 +167,7 @@ Module modRegistry
                 'Comポート名を取得
                 str = instance.Name
                 'デバイスのIDを取得
-                tmp = instance.DeviceID
-                RetDeviceID = tmp.ToString
+                RetDeviceID = instance.DeviceID
                 'VIDを探す
                 j = RetDeviceID.IndexOf("VID_")
                 If (j <> -1) Then
