@@ -51,7 +51,7 @@ Module modRegistry
         Dim RetCOMID As String
         Dim j As Integer
         Dim IndexEnd As Integer
-        Dim str As String
+        Dim RetName As String
         Dim computer As String = "."
         Dim wmi As Object
         Dim instance As Object
@@ -70,7 +70,7 @@ Module modRegistry
                  "Where (ClassGuid = '{4D36E978-E325-11CE-BFC1-08002BE10318}')" _
                  & " and (Name like '%(COM%)')")
 
-        str = ""
+        RetName = ""
         RetCOMID = ""
         RetDeviceID = ""
         RetVID = ""
@@ -108,7 +108,7 @@ Module modRegistry
                 'Comポート取得
                 For Each instance In instances
                     'Comポート名を取得
-                    str = instance.Name
+                    RetName = instance.Name
                     'デバイスのIDを取得
                     RetDeviceID = instance.DeviceID
                     'VIDを探す
@@ -124,11 +124,11 @@ Module modRegistry
                                 RetPID = RetDeviceID.Substring(j, 8)
                                 If (RetPID = strPID) Then
                                     'Comポート名を見つけ
-                                    j = str.IndexOf("(COM")
+                                    j = RetName.IndexOf("(COM")
                                     ' For example, Name "USB Serial (COM5)" has "(" at 11 and ")"
                                     ' at 16, so Substring(12, 4) gives "COM5".
-                                    IndexEnd = str.IndexOf(")", j)
-                                    RetCOMID = str.Substring(j + 1, IndexEnd - j - 1)
+                                    IndexEnd = RetName.IndexOf(")", j)
+                                    RetCOMID = RetName.Substring(j + 1, IndexEnd - j - 1)
                                     pStrComPort = RetCOMID
                                     FoundFlag = True
                                     Exit For
@@ -165,7 +165,7 @@ Module modRegistry
             'Comポート取得
             For Each instance In instances
                 'Comポート名を取得
-                str = instance.Name
+                RetName = instance.Name
                 'デバイスのIDを取得
                 RetDeviceID = instance.DeviceID
                 'VIDを探す
@@ -181,9 +181,9 @@ Module modRegistry
                             RetPID = RetDeviceID.Substring(j, 8)
                             If (RetPID = strPID) Then
                                 'Comポート名を見つけ
-                                j = str.IndexOf("(COM")
-                                IndexEnd = str.IndexOf(")", j)
-                                RetCOMID = str.Substring(j + 1, IndexEnd - j - 1)
+                                j = RetName.IndexOf("(COM")
+                                IndexEnd = RetName.IndexOf(")", j)
+                                RetCOMID = RetName.Substring(j + 1, IndexEnd - j - 1)
                                 pStrComPort = RetCOMID
                                 FoundFlag = True
                                 Exit For

@@ -166,14 +166,14 @@ ErrHandler:
     'インスタンスチェック
     Public Function PrevInstance() As Boolean
 
-        Dim Process As String
+        Dim ProcessName As String
         Dim RetFoundFlg As Boolean
 
-        Process = System.Diagnostics.Process.GetCurrentProcess.ProcessName
+        ProcessName = System.Diagnostics.Process.GetCurrentProcess.ProcessName
         RetFoundFlg = False
         ' The current process is in this list, so a count above 1 means another process with the
         ' same name is running, whatever program it is.
-        If System.Diagnostics.Process.GetProcessesByName(Process).Length > 1 Then
+        If System.Diagnostics.Process.GetProcessesByName(ProcessName).Length > 1 Then
             RetFoundFlg = True
         End If
         PrevInstance = RetFoundFlg
