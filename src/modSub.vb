@@ -116,7 +116,6 @@ ErrHandler:
         ' ReWrite_MainCPU resets the bar to 0 so a previous run's value is not shown, then returns
         ' the result of SubWriteMainCPU. Any error returns False.
         Dim tmpMode As Short = 0
-        Dim tmpStr As String = ""
 
         On Error GoTo ErrHandler
 
