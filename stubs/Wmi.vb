@@ -1,16 +1,13 @@
 ' Stand-in for WMI, which Mono lacks. GetObject("winmgmts:...") returns a service whose ExecQuery
 ' keeps the Win32_PNPEntity rows of a plain device table that fit the query's Where clause
 ' (conditions "Field = 'text'" and "Field like 'pattern'" joined by and). The table has one device a
-' line: ClassGuid, DeviceID, Name. Its path is the setting WMI_DEVICE_TABLE (default devices.txt).
+' line: ClassGuid, DeviceID, Name, in devices.txt in the working folder.
 Module Wmi
 
-    Public WmiDeviceTable As String = If(Environment.GetEnvironmentVariable("WMI_DEVICE_TABLE"), "devices.txt")
+    Public Const WmiDeviceTable As String = "devices.txt"
 
     Public Function GetObject(ByVal PathName As String) As Object
-        If PathName.StartsWith("winmgmts:") Then
-            Return New WmiService()
-        End If
-        Return Interaction.GetObject(PathName)
+        Return New WmiService()
     End Function
 
 End Module
